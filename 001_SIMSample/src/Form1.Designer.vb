@@ -29,8 +29,8 @@ Partial Class Form1
         Me.CmdAdd = New System.Windows.Forms.Button
         Me.CmdCls = New System.Windows.Forms.Button
         Me.CmdView = New System.Windows.Forms.Button
-        Me.SIMCity = New TCTSIM.TCTSIM
-        Me.SIMCountry = New TCTSIM.TCTSIM
+        Me.SIMCity = New DRALAVO.SIM
+        Me.SIMCountry = New DRALAVO.SIM
         Me.DGView = New System.Windows.Forms.DataGrid
         CType(Me.DGView, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
@@ -191,8 +191,8 @@ Partial Class Form1
     End Sub
 
     Friend WithEvents DGView As System.Windows.Forms.DataGrid
-    Friend WithEvents SIMCountry As TCTSIM.TCTSIM
-    Friend WithEvents SIMCity As TCTSIM.TCTSIM
+    Friend WithEvents SIMCountry As DRALAVO.SIM
+    Friend WithEvents SIMCity As DRALAVO.SIM
     Friend WithEvents CmdView As System.Windows.Forms.Button
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label

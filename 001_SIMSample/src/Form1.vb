@@ -120,12 +120,18 @@ Public Class Form1
         End Try
     End Sub
 
-    Private Sub DGView_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub DGView_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles DGView.KeyDown
         Dim blnTrue As Boolean = True
         If DGView.Visible = blnTrue And e.KeyCode = Keys.Escape Then
             DGView.Visible = False
         End If
     End Sub
+
+    Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
+        ' Mono's DataGrid takes Escape for itself before its KeyDown is raised, so it is handed on here.
+        If DGView.ContainsFocus Then DGView_KeyDown(DGView, New KeyEventArgs(keyData))
+        Return MyBase.ProcessCmdKey(msg, keyData)
+    End Function
 
     Private Sub Clrscr()
         Me.TxtName.Text = ""

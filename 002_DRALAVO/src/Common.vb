@@ -95,7 +95,7 @@ Public Module Common
 #Region " Friend Classes "
     Friend Class SIMStruct
         Public RefId, FrmId As Integer
-        Public Table As DataTable
+        Public Tbl As DataTable
         Public SearchDirAll As Boolean = True  'Default is true
         Public Sub New(ByVal RId As Integer, ByVal FId As Integer)
             RefId = RId
@@ -105,7 +105,7 @@ Public Module Common
         Public Sub New(ByVal RId As Integer, ByVal FId As Integer, ByVal Table As DataTable)
             RefId = RId
             FrmId = FId
-            Me.Table = Table
+            Me.Tbl = Table
             SearchDirAll = SearchAll
         End Sub
     End Class

@@ -73,6 +73,8 @@ Public Class DRALAVOGrid
         End Set
     End Property
 
+    Public RefName As String
+    Public Event DeletedRow(ByVal sender As Object, ByVal e As System.EventArgs)
     Public Event RowDeleted(ByVal sender As Object, ByVal e As System.Data.DataRowChangeEventArgs)
     Public Event RowDeleting(ByVal sender As Object, ByVal e As System.Data.DataRowChangeEventArgs)
     Public Event RowChanged(ByVal sender As Object, ByVal e As System.Data.DataRowChangeEventArgs)

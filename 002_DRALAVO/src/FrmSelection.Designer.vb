@@ -16,7 +16,7 @@ Partial Class FrmSelection
 
     Friend WithEvents CmdAll As System.Windows.Forms.Button
     Friend WithEvents CmdStart As System.Windows.Forms.Button
-    Public WithEvents DGValues As A2KDataGrid
+    Public WithEvents DGValues As DRALAVOGrid
     Public WithEvents TxtValue As System.Windows.Forms.TextBox
     Public WithEvents CmdOk As System.Windows.Forms.Button
     Friend WithEvents Label1 As System.Windows.Forms.Label
@@ -32,7 +32,7 @@ Partial Class FrmSelection
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
         Me.CmdAll = New System.Windows.Forms.Button()
         Me.CmdStart = New System.Windows.Forms.Button()
-        Me.DGValues = New A2KDataGrid()
+        Me.DGValues = New DRALAVOGrid()
         Me.TxtValue = New System.Windows.Forms.TextBox()
         Me.CmdOk = New System.Windows.Forms.Button()
         Me.CmdRight = New System.Windows.Forms.Button()
