@@ -1,0 +1,102 @@
+Imports System.Reflection
+Imports System.Threading
+Imports MySqlConnector
+
+' The programs that the tests start share DRALAVO's connection and lists: one test at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Starts SIMSample as its Main does, Application.Run(New Form1), on a thread of its own, runs test
+''' steps on that thread and answers the modal windows they open: a message box is closed with
+''' Reply and its text kept in Said; any other window is handed to OnDialog.
+''' </summary>
+Public Class Program
+    Implements IDisposable
+
+    Public Form As SIMSample.Form1
+    Public ReadOnly Said As New List(Of String)
+    Public Reply As DialogResult = DialogResult.OK
+    Public OnDialog As Action(Of Form)
+    Public ReadOnly UI As Thread
+    Private ReadOnly Answered As New List(Of Form)
+
+    Public Sub New()
+        ' Each program opens DRALAVO's shared connection anew, as a new process does.
+        DRALAVO.Common.OleConnection = Activator.CreateInstance(DRALAVO.Common.OleConnection.GetType())
+        Dim Shown As New ManualResetEvent(False)
+        UI = New Thread(Sub()
+                            Form = New SIMSample.Form1
+                            AddHandler Form.Shown, Sub() Shown.Set()
+                            Dim Watch As New Windows.Forms.Timer With {.Interval = 50, .Enabled = True}
+                            AddHandler Watch.Tick, AddressOf Answer
+                            Application.Run(Form)
+                        End Sub)
+        UI.Start()
+        Shown.WaitOne()
+    End Sub
+
+    Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
+        For Each Frm As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If Not Frm.Modal OrElse Not Frm.Visible OrElse Answered.Contains(Frm) Then Continue For
+            Answered.Add(Frm)
+            Dim Text As FieldInfo = Frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+            If Text Is Nothing Then
+                OnDialog(Frm)
+            Else
+                Said.Add(Text.GetValue(Frm))
+                Frm.DialogResult = Reply
+            End If
+        Next
+    End Sub
+
+    Public Sub Run(ByVal Steps As Action)
+        Form.Invoke(Steps)
+    End Sub
+
+    ''' <summary>
+    ''' Presses Key in the form's focused control as Mono's message loop hands a key on: the control and
+    ''' its parents pre-process it, and what they leave goes to the control's window procedure.
+    ''' </summary>
+    Public Shared Sub Press(ByVal Frm As Form, ByVal Key As Keys)
+        Dim Target As Control = If(Frm.ActiveControl, Frm)
+        Dim M As Message = Message.Create(Target.Handle, &H100, New IntPtr(Key), IntPtr.Zero)
+        If Target.PreProcessControlMessage(M) <> PreProcessControlState.MessageProcessed Then
+            GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Target, {M})
+        End If
+    End Sub
+
+    Public Function Box(ByVal Name As String) As Control
+        Return Form.Controls(Name)
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not Form.IsDisposed Then Run(AddressOf Form.Dispose)
+        UI.Join()
+    End Sub
+End Class
+
+''' <summary>The test's own view of the SIMDemo database, beside the code under test.</summary>
+Public Module Db
+    Public Function Scalar(ByVal Sql As String, ByVal ParamArray Values() As Object) As Object
+        Using Con As New MySqlConnection("Server=dbserver.example;User Id=sa;Password=YOUR_PASSWORD;Database=SIMDemo")
+            Con.Open()
+            Dim Cmd As New MySqlCommand(Sql, Con)
+            For Each V As Object In Values
+                Cmd.Parameters.Add(New MySqlParameter With {.Value = V})
+            Next
+            Return Cmd.ExecuteScalar()
+        End Using
+    End Function
+
+    ''' <summary>Adds an entry to a SIM list and gives its SimId.</summary>
+    Public Function AddEntry(ByVal RefName As String, ByVal Name As String) As Integer
+        Scalar("INSERT INTO SIM SELECT ifnull(max(SimId), 0) + 1, ?, (SELECT RefId FROM SIMRef WHERE RefName = ?), 1 FROM SIM", Name, RefName)
+        Return Scalar("SELECT SimId FROM SIM WHERE SimName = ?", Name)
+    End Function
+
+    ''' <summary>Removes what the tests wrote: every name starting with Test.</summary>
+    Public Sub Clean()
+        Scalar("DELETE FROM SIM WHERE SimName LIKE 'Test%'")
+        Scalar("DELETE FROM SIMDemo WHERE Name LIKE 'Test%'")
+    End Sub
+End Module
