@@ -1,27 +1,12 @@
 ''' <summary>SIMSample's Form1 jobs: start, add, view and close, against the SIMDemo database.</summary>
 Public Class Form1Tests
-    Implements IDisposable
-
-    Private ReadOnly CityId, CountryId As Integer
-    Private ReadOnly App As Program
-
-    Public Sub New()
-        Db.Clean()
-        CityId = Db.AddEntry("City", "Testville")
-        CountryId = Db.AddEntry("Country", "Testland")
-        App = New Program
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        App.Dispose()
-        Db.Clean()
-    End Sub
+    Inherits ProgramTest
 
     Private Sub Fill(ByVal Name As String)
         App.Box("TxtName").Text = Name
         App.Box("TxtAdd1").Text = "1 High Street"
         App.Box("TxtAdd2").Text = "Flat 2"
-        CType(App.Box("SIMCity"), DRALAVO.SIM).SelectedValue = CityId
+        CType(App.Box("SIMCity"), DRALAVO.SIM).SelectedValue = VilleId
         CType(App.Box("SIMCountry"), DRALAVO.SIM).SelectedValue = CountryId
     End Sub
 
@@ -41,7 +26,7 @@ Public Class Form1Tests
                     CType(App.Box("CmdAdd"), Button).PerformClick()
                 End Sub)
         Assert.Equal({"Entry Saved"}, App.Said)
-        Assert.Equal(1L, Db.Scalar("SELECT count(*) FROM SIMDemo WHERE Name = ? AND Address1 = '1 High Street' AND Address2 = 'Flat 2' AND CityId = ? AND CountryId = ?", "Test O'Brien", CityId, CountryId))
+        Assert.Equal(1L, Db.Scalar("SELECT count(*) FROM SIMDemo WHERE Name = ? AND Address1 = '1 High Street' AND Address2 = 'Flat 2' AND CityId = ? AND CountryId = ?", "Test O'Brien", VilleId, CountryId))
         Assert.Equal("", App.Box("TxtName").Text & App.Box("TxtAdd1").Text & App.Box("TxtAdd2").Text)
         Assert.Equal("Testville", App.Box("SIMCity").Text)
         Assert.Equal("Testland", App.Box("SIMCountry").Text)
@@ -54,7 +39,7 @@ Public Class Form1Tests
                     CType(App.Box("CmdAdd"), Button).PerformClick()
                 End Sub)
         Assert.Empty(App.Said)
-        Assert.Equal(0L, Db.Scalar("SELECT count(*) FROM SIMDemo WHERE CityId = ?", CityId))
+        Assert.Equal(0L, Db.Scalar("SELECT count(*) FROM SIMDemo WHERE CityId = ?", VilleId))
     End Sub
 
     <Fact>

@@ -15,6 +15,7 @@ Public Class Program
 
     Public Form As SIMSample.Form1
     Public ReadOnly Said As New List(Of String)
+    Public ReadOnly Errors As New List(Of Exception)
     Public Reply As DialogResult = DialogResult.OK
     Public OnDialog As Action(Of Form)
     Public ReadOnly UI As Thread
@@ -29,19 +30,29 @@ Public Class Program
                             AddHandler Form.Shown, Sub() Shown.Set()
                             Dim Watch As New Windows.Forms.Timer With {.Interval = 50, .Enabled = True}
                             AddHandler Watch.Tick, AddressOf Answer
+                            AddHandler Application.ThreadException, Sub(S, E) Errors.Add(E.Exception)
                             Application.Run(Form)
                         End Sub)
+        UI.IsBackground = True
         UI.Start()
         Shown.WaitOne()
     End Sub
 
     Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
         For Each Frm As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If Not Frm.Modal OrElse Not Frm.Visible OrElse Answered.Contains(Frm) Then Continue For
+            If Not Frm.Modal OrElse Not Frm.Visible OrElse Frm.InvokeRequired OrElse Answered.Contains(Frm) Then Continue For
             Answered.Add(Frm)
             Dim Text As FieldInfo = Frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
             If Text Is Nothing Then
-                OnDialog(Frm)
+                ' Run after this tick, so that the timer answers the message boxes that OnDialog opens.
+                Frm.BeginInvoke(Sub()
+                                    Try
+                                        OnDialog(Frm)
+                                    Catch ex As Exception
+                                        Errors.Add(ex)
+                                        Frm.Close()
+                                    End Try
+                                End Sub)
             Else
                 Said.Add(Text.GetValue(Frm))
                 Frm.DialogResult = Reply
@@ -49,8 +60,11 @@ Public Class Program
         Next
     End Sub
 
+    ''' <summary>Runs Steps on the program's thread; a step that fails or hangs fails the test.</summary>
     Public Sub Run(ByVal Steps As Action)
-        Form.Invoke(Steps)
+        Dim Done As IAsyncResult = Form.BeginInvoke(Steps)
+        Assert.True(Done.AsyncWaitHandle.WaitOne(20000), "The steps did not end.")
+        Assert.Empty(Errors)
     End Sub
 
     ''' <summary>
@@ -65,13 +79,39 @@ Public Class Program
         End If
     End Sub
 
+    ''' <summary>Clicks a control, or double-clicks it with OnDoubleClick, as its mouse handling does.</summary>
+    Public Shared Sub Click(ByVal Target As Control, Optional ByVal Handler As String = "OnClick")
+        GetType(Control).GetMethod(Handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Target, {EventArgs.Empty})
+    End Sub
+
     Public Function Box(ByVal Name As String) As Control
         Return Form.Controls(Name)
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If Not Form.IsDisposed Then Run(AddressOf Form.Dispose)
-        UI.Join()
+        If Not Form.IsDisposed Then Form.BeginInvoke(New Action(AddressOf Form.Dispose))
+        UI.Join(5000)
+    End Sub
+End Class
+
+''' <summary>A test against a new SIMSample, with the cities Testville and Testburg and the country Testland.</summary>
+Public MustInherit Class ProgramTest
+    Implements IDisposable
+
+    Protected ReadOnly VilleId, BurgId, CountryId As Integer
+    Protected ReadOnly App As Program
+
+    Protected Sub New()
+        Db.Clean()
+        VilleId = Db.AddEntry("City", "Testville")
+        BurgId = Db.AddEntry("City", "Testburg")
+        CountryId = Db.AddEntry("Country", "Testland")
+        App = New Program
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        App.Dispose()
+        Db.Clean()
     End Sub
 End Class
 

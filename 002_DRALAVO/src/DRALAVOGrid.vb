@@ -286,6 +286,25 @@ Public Class DRALAVOGrid
     End Sub
 #End Region
 
+    Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
+        ' Delete removes the current entry from the grid's SIM list, before the base grid would delete
+        ' the row from its view.
+        If keyData = Keys.Delete AndAlso RefName IsNot Nothing AndAlso CurrentRowIndex >= 0 Then
+            SIMAccess.SaveFunction(Saving.SaveType.Delete, Me(CurrentRowIndex, ColumnOrdinal("SimId")), "", RefName, 0)
+            RaiseEvent DeletedRow(Me, EventArgs.Empty)
+            Return True
+        End If
+        Return MyBase.ProcessCmdKey(msg, keyData)
+    End Function
+
+    Private LastCell As DataGridCell
+    Protected Overrides Sub OnCurrentCellChanged(ByVal e As System.EventArgs)
+        ' Mono raises CurrentCellChanged whenever its list resets, also when the cell stays where it was.
+        If CurrentCell.Equals(LastCell) Then Exit Sub
+        LastCell = CurrentCell
+        MyBase.OnCurrentCellChanged(e)
+    End Sub
+
     Private Sub DRALAVOGrid_CurrentCellChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.CurrentCellChanged
         Try
             Dim Tbl As DataTable

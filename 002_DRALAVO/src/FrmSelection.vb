@@ -19,6 +19,9 @@ Public Class FrmSelection
         InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call
+        ' Set before the window exists: under Mono, setting it on a shown form makes a new window and
+        ' leaves the old one to be painted after the form is disposed.
+        ShowInTaskbar = False
 
     End Sub
 
@@ -120,7 +123,13 @@ Public Class FrmSelection
             ' can be typed. For example, with display column Name, anywhere-mode on and input
             ' O'Ne, it gives Name like '*O''Ne*'. Any failure, including a missing SIMHash entry,
             ' is reported as an invalid reference name.
+            ' Mono's DataGrid takes the focus when its list resets and keeps its old row count until it
+            ' is bound anew: both are set right after the filter.
+            Dim Typing As Boolean = TxtValue.Focused
             _ValueView.RowFilter = _Source.DisplayMember & " like '" & IIf(SIMHash(RefName.ToUpper).SearchDirAll, "*", "") & Replace(Filter, "'", "''") & "*'" & IIf(FilterIds = "", "", " and SimId in (" & FilterIds & ")")
+            DGValues.DataSource = Nothing
+            DGValues.DataSource = _ValueView
+            If Typing Then TxtValue.Focus()
         Catch ex As Exception
             MsgBox("FormName - " & Me.Text & " , Exception - " & "Invalid Reference Name")
         End Try
@@ -171,7 +180,7 @@ Public Class FrmSelection
             If SIMAccess.GetValue(RefName, Trim(TxtValue.Text)) = -1 And SIMobj.Add = True Then
                 If MsgBox("Add This Entry To " & RefName & " Master ?", MsgBoxStyle.YesNo, Me.Text) = MsgBoxResult.Yes Then
                     Try
-                        SIMAccess.SaveFunction(Saving.SaveType.Add, _Value, Trim(TxtValue.Text.Replace("'", "''")), RefName, 0)    'calling Saving module
+                        SIMAccess.SaveFunction(Saving.SaveType.Add, _Value, Trim(TxtValue.Text), RefName, 0)    'calling Saving module
                         ' Reassigning Source rebinds the grid and resets the view filter to
                         ' FilterIds only, so the typed-text filter is applied again after it.
                         Source = SIMAccess.GetSelectionSource(RefName)
@@ -243,6 +252,16 @@ Public Class FrmSelection
         End If
     End Sub
 
+    Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
+        ' Mono's DataGrid takes Enter and Escape for itself before its KeyDown is raised, so they are
+        ' handed on here.
+        If DGValues.ContainsFocus AndAlso (keyData = Keys.Enter OrElse keyData = Keys.Escape) Then
+            DGValues_KeyDown(DGValues, New KeyEventArgs(keyData))
+            Return True
+        End If
+        Return MyBase.ProcessCmdKey(msg, keyData)
+    End Function
+
     Private Sub FrmSelection_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         ' KeyPreview is on, so Escape closes the dialog from any control.
         If e.KeyCode = Keys.Escape Then Me.Close()
@@ -263,9 +282,8 @@ Public Class FrmSelection
     Private Sub CmdRight_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdRight.Click
         'Update data
         Try
-            ' Saves the typed name against _Value, the id of the row last taken from the grid;
-            ' quotes are doubled first.
-            SIMAccess.SaveFunction(Saving.SaveType.Edit, _Value, Trim(TxtValue.Text.Replace("'", "''")), RefName, 0)    'calling Saving module
+            ' Saves the typed name against _Value, the id of the row last taken from the grid.
+            SIMAccess.SaveFunction(Saving.SaveType.Edit, _Value, Trim(TxtValue.Text), RefName, 0)    'calling Saving module
             'Refresh DataGrid.
             Source = SIMAccess.GetSelectionSource(RefName)
             TxtValue.Text = ""
@@ -301,6 +319,7 @@ Public Class FrmSelection
                 NotAccept = True
                 TxtValue.Text = DGValues.Item(DGValues.CurrentCell.RowNumber, intIndex)
                 NotAccept = False
+                CmdOk.Enabled = True
 
             Catch ex As Exception
                 MsgBox(ex.Message)

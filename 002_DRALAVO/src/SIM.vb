@@ -272,4 +272,28 @@ Public Class SIM
 
     End Sub
 
+    Private PreText As String = ""
+    Private Sub SIM_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.TextChanged
+        ' Text set from code is what a dismissed selection goes back to; text typed by the user opens
+        ' the selection for this list.
+        If Not ShowGrid Then PreText = Text : Exit Sub
+        Dim Frm As New FrmSelection
+        Frm.RefName = _RefName
+        Frm.FilterIds = FilterIds
+        Frm.Source = SIMAccess.GetSelectionSource(_RefName)
+        Frm.DisplayValue = Text
+        Frm.FormColorScheme(_ColorScheme)
+        Frm.ButtonColorScheme(_BtnColorScheme)
+        Frm.DGColorScheme(_GridColorScheme)
+        If Frm.ShowDialog() = DialogResult.OK Then
+            SelectedValue = Frm.SelectedValue
+            RaiseEvent ItemChanged(Me, EventArgs.Empty)
+        Else
+            ShowGrid = False
+            Text = PreText
+            ShowGrid = True
+        End If
+        Frm.Dispose()
+    End Sub
+
 End Class
