@@ -74,9 +74,29 @@ Public Class Program
     Public Shared Sub Press(ByVal Frm As Form, ByVal Key As Keys)
         Dim Target As Control = If(Frm.ActiveControl, Frm)
         Dim M As Message = Message.Create(Target.Handle, &H100, New IntPtr(Key), IntPtr.Zero)
-        If Target.PreProcessControlMessage(M) <> PreProcessControlState.MessageProcessed Then
-            GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Target, {M})
-        End If
+        If Target.PreProcessControlMessage(M) <> PreProcessControlState.MessageProcessed Then Send(Target, M.Msg, Key)
+    End Sub
+
+    ''' <summary>Types a character into a control and lets the key go.</summary>
+    Public Shared Sub Type(ByVal Target As Control, ByVal Character As Char)
+        Send(Target, &H102, AscW(Character))
+        Send(Target, &H101, AscW(Char.ToUpper(Character)))
+    End Sub
+
+    Private Shared Sub Send(ByVal Target As Control, ByVal Msg As Integer, ByVal WParam As Integer)
+        Dim M As Message = Message.Create(Target.Handle, Msg, New IntPtr(WParam), IntPtr.Zero)
+        GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Target, {M})
+    End Sub
+
+    ''' <summary>Waits until the program has done what its steps left to do and no dialog is open.</summary>
+    Public Sub Settle()
+        Dim Busy As Boolean = True
+        For Wait = 1 To 200
+            Run(Sub() Busy = Application.OpenForms.Cast(Of Form).Any(Function(Frm) Frm.Modal))
+            If Not Busy Then Exit Sub
+            Thread.Sleep(50)
+        Next
+        Assert.False(Busy, "A dialog stayed open.")
     End Sub
 
     ''' <summary>Clicks a control, or double-clicks it with OnDoubleClick, as its mouse handling does.</summary>

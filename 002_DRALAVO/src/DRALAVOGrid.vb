@@ -160,6 +160,9 @@ Public Class DRALAVOGrid
                 ColMap = CType(_Style.GridColumnStyles(selobj.DisplayMember), DataGridTextBoxColumn)
                 txt = CType(ColMap.TextBox, DataGridTextBox)
                 AddHandler txt.KeyUp, AddressOf Col_KeyUp
+                ' Mono's DataGridTextBox raises no KeyUp while a cell is edited: there the lookup
+                ' follows each typed character once it stands in the box.
+                If Type.GetType("Mono.Runtime") IsNot Nothing Then AddHandler txt.KeyPress, AddressOf Col_KeyPress
                 ColVal = CType(_Style.GridColumnStyles(selobj.ValueMember), DataGridTextBoxColumn)
                 Try
                     AddHandler Tbl.ColumnChanged, AddressOf ColumnChanged
@@ -235,6 +238,7 @@ Public Class DRALAVOGrid
                 ' if the user typed something that may have different results 
                 ' display the form selection to choose between the results
                 Dim frm As New FrmSelection
+                frm.RefName = RefName
                 frm.Source = Me.SelectionHash(sender.name)
                 frm.DisplayValue = sender.Text
                 frm.TxtValue.Text = sender.text
@@ -265,8 +269,9 @@ Public Class DRALAVOGrid
                     End Try
 
                 Else
-                    ' A dismissed dialog restores the text from before the edit.
-                    sender.undo()
+                    ' A dismissed dialog restores the text from before the edit, the cell's value (Mono's
+                    ' Undo takes back only the typed character).
+                    sender.Text = DisplayValue
                 End If
                 frm.Dispose()
             ElseIf res.Rows.Count = 1 Then
@@ -281,6 +286,9 @@ Public Class DRALAVOGrid
             ' Marks every row of the lookup table as unchanged.
             res.AcceptChanges()
         End If
+    End Sub
+    Private Sub Col_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+        BeginInvoke(New KeyEventHandler(AddressOf Col_KeyUp), sender, New KeyEventArgs(Keys.None))
     End Sub
     Private Sub col_Enter(ByVal sender As Object, ByVal e As System.EventArgs)
     End Sub
