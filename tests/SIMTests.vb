@@ -151,6 +151,8 @@ Public Class SIMTests
                           Program.Press(S, Keys.Down)
                           Program.Press(S, Keys.Delete)
                           Assert.Empty(Listed(S))
+                          ' Only the new row is left: nothing more to delete.
+                          Program.Press(S, Keys.Delete)
                           Program.Press(S, Keys.Escape)
                       End Sub)
         Assert.Equal("Testville", Names("Test%"))

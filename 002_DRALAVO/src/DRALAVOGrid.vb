@@ -295,9 +295,10 @@ Public Class DRALAVOGrid
 #End Region
 
     Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
-        ' Delete removes the current entry from the grid's SIM list, before the base grid would delete
-        ' the row from its view.
-        If keyData = Keys.Delete AndAlso RefName IsNot Nothing AndAlso CurrentRowIndex >= 0 Then
+        ' Delete removes the current entry (not the new row) from the grid's SIM list, before the base
+        ' grid would delete the row from its view.
+        If keyData = Keys.Delete AndAlso RefName IsNot Nothing AndAlso CurrentRowIndex >= 0 _
+            AndAlso CurrentRowIndex < BindingContext(DataSource, DataMember).Count Then
             SIMAccess.SaveFunction(Saving.SaveType.Delete, Me(CurrentRowIndex, ColumnOrdinal("SimId")), "", RefName, 0)
             RaiseEvent DeletedRow(Me, EventArgs.Empty)
             Return True

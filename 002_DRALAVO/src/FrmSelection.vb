@@ -123,8 +123,8 @@ Public Class FrmSelection
             ' can be typed. For example, with display column Name, anywhere-mode on and input
             ' O'Ne, it gives Name like '*O''Ne*'. Any failure, including a missing SIMHash entry,
             ' is reported as an invalid reference name.
-            ' Mono's DataGrid takes the focus when its list resets and keeps its old row count until it
-            ' is bound anew: both are set right after the filter.
+            ' Mono's DataGrid keeps its old row count until it is bound anew and takes the focus when
+            ' its list resets: after the filter, the grid is bound anew and the focus given back.
             Dim Typing As Boolean = TxtValue.Focused
             _ValueView.RowFilter = _Source.DisplayMember & " like '" & IIf(SIMHash(RefName.ToUpper).SearchDirAll, "*", "") & Replace(Filter, "'", "''") & "*'" & IIf(FilterIds = "", "", " and SimId in (" & FilterIds & ")")
             DGValues.DataSource = Nothing
