@@ -10,6 +10,11 @@ Public Class Form1Tests
         CType(App.Box("SIMCountry"), DRALAVO.SIM).SelectedValue = CountryId
     End Sub
 
+    Private Sub Add(ByVal Name As String)
+        Fill(Name)
+        CType(App.Box("CmdAdd"), Button).PerformClick()
+    End Sub
+
     <Fact>
     Public Sub StartOpensForm1WithTheListsBound()
         App.Run(Sub() Fill("Test Start"))
@@ -21,10 +26,7 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub AddSavesTheEntryAndClearsTheTextBoxes()
-        App.Run(Sub()
-                    Fill("Test O'Brien")
-                    CType(App.Box("CmdAdd"), Button).PerformClick()
-                End Sub)
+        App.Run(Sub() Add("Test O'Brien"))
         Assert.Equal({"Entry Saved"}, App.Said)
         Assert.Equal(1L, Db.Scalar("SELECT count(*) FROM SIMDemo WHERE Name = ? AND Address1 = '1 High Street' AND Address2 = 'Flat 2' AND CityId = ? AND CountryId = ?", "Test O'Brien", VilleId, CountryId))
         Assert.Equal("", App.Box("TxtName").Text & App.Box("TxtAdd1").Text & App.Box("TxtAdd2").Text)
@@ -34,10 +36,7 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub AddWithoutANameSavesAndSaysNothing()
-        App.Run(Sub()
-                    Fill(" ")
-                    CType(App.Box("CmdAdd"), Button).PerformClick()
-                End Sub)
+        App.Run(Sub() Add(" "))
         Assert.Empty(App.Said)
         Assert.Equal(0L, Db.Scalar("SELECT count(*) FROM SIMDemo WHERE CityId = ?", VilleId))
     End Sub
@@ -46,8 +45,7 @@ Public Class Form1Tests
     Public Sub ViewShowsTheEntriesUntilEscapeOrAdd()
         Dim Grid As DataGrid = App.Box("DGView")
         App.Run(Sub()
-                    Fill("Test View")
-                    CType(App.Box("CmdAdd"), Button).PerformClick()
+                    Add("Test View")
                     CType(App.Box("CmdView"), Button).PerformClick()
                 End Sub)
         Assert.True(Grid.Visible)
