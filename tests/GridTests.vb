@@ -37,6 +37,13 @@ Public Class GridTests
                 End Sub)
     End Sub
 
+    ''' <summary>The City list with its id column first in the table, its name first in the dialog's grid.</summary>
+    Private Shared Function IdFirstCity() As DRALAVO.SelectionDefinitions.SelectionDef
+        IdFirstCity = DRALAVO.SIMAccess.GetSelectionSource("City")
+        IdFirstCity.DataTbl = CType(IdFirstCity.DataTbl, DataTable).Copy()
+        IdFirstCity.DataTbl.Columns("SimId").SetOrdinal(0)
+    End Function
+
     ''' <summary>Types a character into the SimName cell of the first row and gives what ValueChanged said.</summary>
     Private Function TypeInto(ByVal Selection As DRALAVO.SelectionDefinitions.SelectionDef, ByVal Character As Char) As Object
         Dim Said As Object = Nothing
@@ -61,7 +68,7 @@ Public Class GridTests
                            Program.Press(S, Keys.Down)
                            Program.Press(S, Keys.Enter)
                        End Sub
-        Assert.Equal("Testville", TypeInto(DRALAVO.SIMAccess.GetSelectionSource("City"), "T"c))
+        Assert.Equal("Testville", TypeInto(IdFirstCity(), "T"c))
         Assert.Equal({"Testville", VilleId}, {Grid(0, 0), Grid(0, 1)})
     End Sub
 
@@ -70,6 +77,19 @@ Public Class GridTests
         App.OnDialog = Sub(F) Program.Press(F, Keys.Escape)
         Assert.Null(TypeInto(DRALAVO.SIMAccess.GetSelectionSource("City"), "x"c))
         Assert.Equal("Testburg", CType(Style.GridColumnStyles(0), DataGridTextBoxColumn).TextBox.Text)
+    End Sub
+
+    <Fact>
+    Public Sub DeleteInTheSelectionRemovesTheEntry()
+        App.OnDialog = Sub(F)
+                           Dim S As DRALAVO.FrmSelection = F
+                           S.TxtValue.Text = "Testb"
+                           S.DGValues.Focus()
+                           Program.Press(S, Keys.Delete)
+                           S.Close()
+                       End Sub
+        TypeInto(IdFirstCity(), "x"c)
+        Assert.Equal(0L, Db.Scalar("SELECT count(*) FROM SIM WHERE SimName = 'Testburg'"))
     End Sub
 
     <Fact>

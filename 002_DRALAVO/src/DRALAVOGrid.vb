@@ -299,7 +299,7 @@ Public Class DRALAVOGrid
         ' grid would delete the row from its view.
         If keyData = Keys.Delete AndAlso RefName IsNot Nothing AndAlso CurrentRowIndex >= 0 _
             AndAlso CurrentRowIndex < BindingContext(DataSource, DataMember).Count Then
-            SIMAccess.SaveFunction(Saving.SaveType.Delete, Me(CurrentRowIndex, ColumnOrdinal("SimId")), "", RefName, 0)
+            SIMAccess.SaveFunction(Saving.SaveType.Delete, BindingContext(DataSource, DataMember).Current("SimId"), "", RefName, 0)
             RaiseEvent DeletedRow(Me, EventArgs.Empty)
             Return True
         End If

@@ -208,12 +208,12 @@ Public Class FrmSelection
         Try
             'To Get Value 
             Dim intIndex As Integer = _ValueTbl.Columns(_Source.ValueMember).Ordinal
-            ' Ordinals come from _ValueTbl, so _ValueView must be a view over that same table, as
-            ' the Source setter ensures.
-            _Value = DGValues.Item(DGValues.CurrentCell.RowNumber, intIndex)
+            ' Ordinals come from _ValueTbl and index the view's row (the grid's columns follow its
+            ' style), so _ValueView must be a view over that same table, as the Source setter ensures.
+            _Value = _ValueView(DGValues.CurrentCell.RowNumber)(intIndex)
             intIndex = _ValueTbl.Columns(_Source.DisplayMember).Ordinal
             NotAccept = True
-            TxtValue.Text = DGValues.Item(DGValues.CurrentCell.RowNumber, intIndex)
+            TxtValue.Text = _ValueView(DGValues.CurrentCell.RowNumber)(intIndex)
             NotAccept = False
         Catch ex As Exception
             ' A null cell or a missing current row ends up here.
@@ -228,11 +228,11 @@ Public Class FrmSelection
         If DGValues.VisibleRowCount = 0 Then Exit Sub
         Try
             Dim intIndex As Integer = _ValueTbl.Columns(_Source.ValueMember).Ordinal
-            _Value = DGValues.Item(DGValues.CurrentCell.RowNumber, intIndex)
+            _Value = _ValueView(DGValues.CurrentCell.RowNumber)(intIndex)
 
             intIndex = _ValueTbl.Columns(_Source.DisplayMember).Ordinal
             NotAccept = True
-            TxtValue.Text = DGValues.Item(DGValues.CurrentCell.RowNumber, intIndex)
+            TxtValue.Text = _ValueView(DGValues.CurrentCell.RowNumber)(intIndex)
             NotAccept = False
 
             Me.DialogResult = DialogResult.OK
@@ -313,11 +313,11 @@ Public Class FrmSelection
         If DGValues.VisibleRowCount > 0 And SIMobj.Edit = True Then   'there are some filtered rows
             Try
                 Dim intIndex As Integer = _ValueTbl.Columns(_Source.ValueMember).Ordinal
-                _Value = DGValues.Item(DGValues.CurrentCell.RowNumber, intIndex)
+                _Value = _ValueView(DGValues.CurrentCell.RowNumber)(intIndex)
 
                 intIndex = _ValueTbl.Columns(_Source.DisplayMember).Ordinal
                 NotAccept = True
-                TxtValue.Text = DGValues.Item(DGValues.CurrentCell.RowNumber, intIndex)
+                TxtValue.Text = _ValueView(DGValues.CurrentCell.RowNumber)(intIndex)
                 NotAccept = False
                 CmdOk.Enabled = True
 
