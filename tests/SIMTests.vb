@@ -143,6 +143,18 @@ Public Class SIMTests
                       End Sub)
         Assert.Equal({"Already Exists.."}, App.Said)
         Assert.Equal("Testburg,Testvale", Names("Test%"))
+        ' A row taken with the keys can be edited too.
+        Dim Picked As String = Nothing
+        Type("Test", Sub(S)
+                         Program.Press(S, Keys.Down)
+                         Program.Press(S, Keys.Down)
+                         Picked = S.TxtValue.Text
+                         S.CmdOk.PerformClick()
+                         S.TxtValue.Text = Picked & "2"
+                         S.CmdRight.PerformClick()
+                         S.Close()
+                     End Sub)
+        Assert.Equal(Picked & "2", Names(Picked & "%"))
     End Sub
 
     <Fact>

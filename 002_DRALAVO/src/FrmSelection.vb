@@ -215,8 +215,11 @@ Public Class FrmSelection
             NotAccept = True
             TxtValue.Text = _ValueView(DGValues.CurrentCell.RowNumber)(intIndex)
             NotAccept = False
+            ' A row taken from the grid can be edited again.
+            CmdOk.Enabled = True
         Catch ex As Exception
             ' A null cell or a missing current row ends up here.
+            NotAccept = False
             MsgBox("Null Values not allowed")
         End Try
         ' Shift+Space selects the whole current row, so the highlight follows the current cell.
@@ -238,6 +241,7 @@ Public Class FrmSelection
             Me.DialogResult = DialogResult.OK
             Me.Close()
         Catch ex As Exception
+            NotAccept = False
             MsgBox(ex.Message)
         End Try
 
@@ -322,6 +326,7 @@ Public Class FrmSelection
                 CmdOk.Enabled = True
 
             Catch ex As Exception
+                NotAccept = False
                 MsgBox(ex.Message)
             End Try
         End If
