@@ -23,6 +23,10 @@ Namespace Global.System.Data.OleDb
             Connection.Open()
         End Sub
 
+        Public Sub Close()
+            Connection.Close()
+        End Sub
+
         Public Function BeginTransaction() As OleDbTransaction
             Return New OleDbTransaction(Connection.BeginTransaction())
         End Function

@@ -22,6 +22,15 @@ Public Class Form1Tests
         Assert.Empty(App.Said)
         Assert.Equal("Testville", App.Box("SIMCity").Text)
         Assert.Equal("Testland", App.Box("SIMCountry").Text)
+        ' Connecting again reloads the lists, with what was added since.
+        Dim TownId As Integer = Db.AddEntry("City", "Testtown")
+        App.Run(Sub()
+                    App.Form.Connect()
+                    CType(App.Box("SIMCity"), DRALAVO.SIM).RefName = "City"
+                    CType(App.Box("SIMCity"), DRALAVO.SIM).SelectedValue = TownId
+                End Sub)
+        Assert.Empty(App.Said)
+        Assert.Equal("Testtown", App.Box("SIMCity").Text)
     End Sub
 
     <Fact>

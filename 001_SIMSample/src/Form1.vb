@@ -51,6 +51,7 @@ Public Class Form1
         Try
 
             ConStr = "Provider=SQLOLEDB.1;User Id=sa;pwd=YOUR_PASSWORD;initial catalog=SIMDemo;data source=dbserver.example"
+            Con.Close()
             Con.ConnectionString = ConStr
             Con.Open()
             Cmd.Connection = Con

@@ -38,6 +38,8 @@ Public Module Common
             ";Data Source=" & DBServer & IIf(Pooling, "", ";pooling=false")
         SIMHash.Clear()
         SIMHash = New System.Collections.Hashtable
+        ' A second call reconnects: the connection string can only be changed on a closed connection.
+        OleConnection.Close()
         OleConnection.ConnectionString = ConStr
         OleConnection.Open()
         OleCmd.Connection = OleConnection
