@@ -60,7 +60,8 @@ Public Class SIMTests
 
     <Fact>
     Public Sub EnterOnANameOrADoubleClickPicksIt()
-        Type("Testburg", Sub(S) Program.Press(S, Keys.Enter))
+        ' Spaces around a typed name are left out.
+        Type(" Testburg", Sub(S) Program.Press(S, Keys.Enter))
         Assert.Equal(BurgId, City.SelectedValue)
         Type("Testv", Sub(S) ClickRow(S, 0, "OnDoubleClick"))
         Assert.Equal(VilleId, City.SelectedValue)

@@ -197,7 +197,7 @@ Public Class FrmSelection
             Else
                 ' This is reached with -1 when adding is not allowed; the dialog then stays open.
                 If SIMAccess.GetValue(RefName, Trim(TxtValue.Text)) = -1 Then Exit Sub     'No matching data
-                _Value = SIMAccess.GetValue(RefName, TxtValue.Text)
+                _Value = SIMAccess.GetValue(RefName, Trim(TxtValue.Text))
                 Me.DialogResult = DialogResult.OK
                 Me.Close()
             End If
