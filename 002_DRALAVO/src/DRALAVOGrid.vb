@@ -67,6 +67,10 @@ Public Class DRALAVOGrid
                 Tbl = DataSource.table
             End If
 
+            ' A style set again on the same table forwards each row event once.
+            RemoveHandler Tbl.RowChanged, AddressOf Row_Changed
+            RemoveHandler Tbl.RowDeleting, AddressOf Row_RowDeleting
+            RemoveHandler Tbl.RowDeleted, AddressOf Row_RowDeleted
             AddHandler Tbl.RowChanged, AddressOf Row_Changed
             AddHandler Tbl.RowDeleting, AddressOf Row_RowDeleting
             AddHandler Tbl.RowDeleted, AddressOf Row_RowDeleted
@@ -159,6 +163,9 @@ Public Class DRALAVOGrid
                 ' style.
                 ColMap = CType(_Style.GridColumnStyles(selobj.DisplayMember), DataGridTextBoxColumn)
                 txt = CType(ColMap.TextBox, DataGridTextBox)
+                ' Selections set again look each key up once.
+                RemoveHandler txt.KeyUp, AddressOf Col_KeyUp
+                RemoveHandler txt.KeyPress, AddressOf Col_KeyPress
                 AddHandler txt.KeyUp, AddressOf Col_KeyUp
                 ' Mono's DataGridTextBox raises no KeyUp while a cell is edited: there the lookup
                 ' follows each typed character once it stands in the box.
@@ -265,6 +272,7 @@ Public Class DRALAVOGrid
                         ' Cancelled tells callers that the chosen value could not be stored in the
                         ' row.
                         Cancelled = True
+                        frm.Dispose()
                         Exit Sub
                     End Try
 

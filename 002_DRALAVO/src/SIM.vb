@@ -40,6 +40,9 @@ Public Class SIMAccess
     ''' </summary>
     Public Shared Sub ReBind(ByVal RefName As String)
         SIMHash(RefName.ToUpper()).tbl = RetTable("simName,simId", "SIM,SIMREF", "sim", "SIM.REFID=SIMREF.REFID and RefName='" & SqlText(RefName) & "'")
+        ' The reloaded table rejects blank or duplicate names, as the one that Bind loads.
+        SIMHash(RefName.ToUpper()).tbl.Columns(0).AllowDBNull = False
+        SIMHash(RefName.ToUpper()).tbl.Columns(0).Unique = True
     End Sub
 
     Public Shared Function GetValue(ByVal RefName As String, ByVal Item As String) As Integer
