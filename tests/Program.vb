@@ -92,9 +92,10 @@ Public Class Program
     Public Sub Settle()
         Dim Busy As Boolean = True
         For Wait = 1 To 200
+            ' Mono may run this check before what the steps posted: it waits for that first.
+            Thread.Sleep(50)
             Run(Sub() Busy = Application.OpenForms.Cast(Of Form).Any(Function(Frm) Frm.Modal))
             If Not Busy Then Exit Sub
-            Thread.Sleep(50)
         Next
         Assert.False(Busy, "A dialog stayed open.")
     End Sub
