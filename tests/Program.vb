@@ -22,8 +22,6 @@ Public Class Program
     Private ReadOnly Answered As New List(Of Form)
 
     Public Sub New()
-        ' Each program opens DRALAVO's shared connection anew, as a new process does.
-        DRALAVO.Common.OleConnection = Activator.CreateInstance(DRALAVO.Common.OleConnection.GetType())
         Dim Shown As New ManualResetEvent(False)
         UI = New Thread(Sub()
                             Form = New SIMSample.Form1
