@@ -1,6 +1,6 @@
 #!/bin/sh
 # Stand-in for the SQL Server that SIMSample names: starts Debian's MariaDB on this machine with
-# database SIMDemo, user sa and the schema 001_SIMSample/SIMDemo.sql, and maps dbserver.example to
+# database SIMDemo, user sa and the schema SIMSample/SIMDemo.sql, and maps dbserver.example to
 # 127.0.0.1. Runs again without harm: what exists already is left as it is.
 set -e
 top=$(cd "$(dirname "$0")/.." && pwd)
@@ -16,5 +16,5 @@ if ! mysql -e 'USE SIMDemo' 2>/dev/null; then
     mysql -e "CREATE DATABASE SIMDemo;
         CREATE USER IF NOT EXISTS 'sa'@'%' IDENTIFIED BY 'YOUR_PASSWORD';
         GRANT ALL ON SIMDemo.* TO 'sa'@'%';"
-    mysql SIMDemo < "$top/001_SIMSample/SIMDemo.sql"
+    mysql SIMDemo < "$top/SIMSample/SIMDemo.sql"
 fi
