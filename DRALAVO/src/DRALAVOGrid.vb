@@ -119,8 +119,6 @@ Public Class DRALAVOGrid
             _Selections = Value
             Dim Tbl As DataTable
 
-            Dim mapping As String
-
             ' Without a style, one is created and mapped to the bound table's name, so the column
             ' lookups below have a style to search.
             If _Style Is Nothing Then
@@ -136,11 +134,7 @@ Public Class DRALAVOGrid
                 _Style = New DataGridTableStyle
                 _Style.MappingName = Tbl.TableName
 
-                mapping = Tbl.TableName
-
                 Me.TableStyles.Add(_Style)
-            Else
-                mapping = _Style.MappingName
             End If
 
             If TypeOf DataSource Is DataTable Then
@@ -157,7 +151,6 @@ Public Class DRALAVOGrid
 
                 Dim ColMap As DataGridTextBoxColumn
                 Dim txt As DataGridTextBox
-                Dim ColVal As DataGridTextBoxColumn
 
                 ' DisplayMember and ValueMember must name column styles in the current table
                 ' style.
@@ -170,7 +163,6 @@ Public Class DRALAVOGrid
                 ' Mono's DataGridTextBox raises no KeyUp while a cell is edited: there the lookup
                 ' follows each typed character once it stands in the box.
                 If Type.GetType("Mono.Runtime") IsNot Nothing Then AddHandler txt.KeyPress, AddressOf Col_KeyPress
-                ColVal = CType(_Style.GridColumnStyles(selobj.ValueMember), DataGridTextBoxColumn)
                 Try
                     AddHandler Tbl.ColumnChanged, AddressOf ColumnChanged
                 Catch e As Exception
@@ -253,11 +245,6 @@ Public Class DRALAVOGrid
                     ' if the user choose a value set that value in the grid
                     ' otherwise return the previous one
                     Dim sel_val As Object = frm.SelectedValue
-                    Dim ColVal As System.Windows.Forms.DataGridTextBoxColumn
-                    Dim txt_val As System.Windows.Forms.DataGridTextBox
-                    ColVal = CType(Me._style.GridColumnStyles.Item(1), System.Windows.Forms.DataGridTextBoxColumn)
-
-                    txt_val = CType(ColVal.TextBox, System.Windows.Forms.DataGridTextBox)
                     Try
                         sender.Text = frm.DisplayValue
                         Me(Me.CurrentCell.RowNumber, Me.CurrentCell.ColumnNumber) = frm.DisplayValue
@@ -332,12 +319,12 @@ Public Class DRALAVOGrid
             ElseIf TypeOf DataSource Is DataView Then
                 Tbl = DataSource.table
             End If
-            If Me.CurrentCell.ColumnNumber = 0 Then F = 0 : Exit Sub
+            If Me.CurrentCell.ColumnNumber = 0 Then PrevColumn = 0 : Exit Sub
             ' A column whose style width is 0 counts as hidden. Focus is moved on with Tab, or
-            ' with Shift+Tab when moving left, judged against the previous column in F. Column 0
-            ' is never skipped and resets F.
+            ' with Shift+Tab when moving left of PrevColumn, the column before. Column 0 is never
+            ' skipped and resets PrevColumn.
             If Me.TableStyles(0).GridColumnStyles(Tbl.Columns(Me.CurrentCell.ColumnNumber).ColumnName).Width = 0 Then
-                If Me.CurrentCell.ColumnNumber > F Then
+                If Me.CurrentCell.ColumnNumber > PrevColumn Then
                     SendKeys.Send("{TAB}")
                 Else
                     SendKeys.Send("+{TAB}")
@@ -345,10 +332,10 @@ Public Class DRALAVOGrid
             End If
             ' Remembers the column just left, so the next change knows which way the user is
             ' moving.
-            Me.F = Me.CurrentCell.ColumnNumber
+            Me.PrevColumn = Me.CurrentCell.ColumnNumber
         Catch Exc As Exception
 
         End Try
     End Sub
-    Dim F As Short
+    Dim PrevColumn As Short
 End Class
