@@ -35,14 +35,14 @@ Public Class Form1
         Call Connect()
 
         SIMCity.RefName = "City"
-        SIMCity.ColorScheme = System.Drawing.Color.FromArgb(CType(CType(211, Byte), Integer), CType(CType(211, Byte), Integer), CType(CType(188, Byte), Integer))
-        SIMCity.BtnColorScheme = System.Drawing.Color.FromArgb(CType(CType(26, Byte), Integer), CType(CType(45, Byte), Integer), CType(CType(13, Byte), Integer))
-        SIMCity.GridColorScheme = System.Drawing.Color.FromArgb(CType(CType(182, Byte), Integer), CType(CType(72, Byte), Integer), CType(CType(81, Byte), Integer))
+        SIMCity.ColorScheme = System.Drawing.Color.FromArgb(211, 211, 188)
+        SIMCity.BtnColorScheme = System.Drawing.Color.FromArgb(26, 45, 13)
+        SIMCity.GridColorScheme = System.Drawing.Color.FromArgb(182, 72, 81)
 
         SIMCountry.RefName = "Country"
-        SIMCountry.ColorScheme = System.Drawing.Color.FromArgb(CType(CType(211, Byte), Integer), CType(CType(211, Byte), Integer), CType(CType(188, Byte), Integer))
-        SIMCountry.BtnColorScheme = System.Drawing.Color.FromArgb(CType(CType(26, Byte), Integer), CType(CType(45, Byte), Integer), CType(CType(13, Byte), Integer))
-        SIMCountry.GridColorScheme = System.Drawing.Color.FromArgb(CType(CType(182, Byte), Integer), CType(CType(72, Byte), Integer), CType(CType(81, Byte), Integer))
+        SIMCountry.ColorScheme = System.Drawing.Color.FromArgb(211, 211, 188)
+        SIMCountry.BtnColorScheme = System.Drawing.Color.FromArgb(26, 45, 13)
+        SIMCountry.GridColorScheme = System.Drawing.Color.FromArgb(182, 72, 81)
 
     End Sub
 
@@ -122,8 +122,7 @@ Public Class Form1
     End Sub
 
     Private Sub DGView_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles DGView.KeyDown
-        Dim blnTrue As Boolean = True
-        If DGView.Visible = blnTrue And e.KeyCode = Keys.Escape Then
+        If DGView.Visible And e.KeyCode = Keys.Escape Then
             DGView.Visible = False
         End If
     End Sub
