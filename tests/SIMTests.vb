@@ -87,8 +87,12 @@ Public Class SIMTests
                           CType(S.Controls("CmdAll"), Button).PerformClick()
                           S.TxtValue.Text = "ville"
                           Assert.Empty(Listed(S))
+                          ' A cleared box lists the whole list again.
+                          S.TxtValue.Text = ""
+                          Assert.Contains("Testville", Listed(S))
                           S.Close()
                       End Sub)
+        Assert.Empty(App.Said)
     End Sub
 
     <Fact>

@@ -119,14 +119,15 @@ Public Class FrmSelection
 
     Public Sub RowFilter(ByVal Filter As String)
         Try
-            ' Builds a DataView filter on the display column. Single quotes are doubled and * % [ ]
-            ' put in brackets so they can be typed. For example, with display column Name,
+            ' Builds a DataView filter on the display column. * % [ ] are put in brackets and single
+            ' quotes doubled, so they can be typed (Replace gives Nothing for an empty box, which
+            ' the concatenation takes as empty). For example, with display column Name,
             ' anywhere-mode on and input O'Ne, it gives Name like '*O''Ne*'. Any failure,
             ' including a missing SIMHash entry, is reported as an invalid reference name.
             ' Mono's DataGrid keeps its old row count until it is bound anew and takes the focus when
             ' its list resets: after the filter, the grid is bound anew and the focus given back.
             Dim Typing As Boolean = TxtValue.Focused
-            _ValueView.RowFilter = _Source.DisplayMember & " like '" & IIf(SIMHash(RefName.ToUpper).SearchDirAll, "*", "") & System.Text.RegularExpressions.Regex.Replace(Replace(Filter, "'", "''"), "[\[\]*%]", "[$0]") & "*'" & IIf(FilterIds = "", "", " and SimId in (" & FilterIds & ")")
+            _ValueView.RowFilter = _Source.DisplayMember & " like '" & IIf(SIMHash(RefName.ToUpper).SearchDirAll, "*", "") & Replace(System.Text.RegularExpressions.Regex.Replace(Filter, "[\[\]*%]", "[$0]"), "'", "''") & "*'" & IIf(FilterIds = "", "", " and SimId in (" & FilterIds & ")")
             DGValues.DataSource = Nothing
             DGValues.DataSource = _ValueView
             If Typing Then TxtValue.Focus()
