@@ -121,11 +121,11 @@ Public Class SIMAccess
                 End If
             ElseIf Mode = Saving.SaveType.Edit Then
                 OleCmd.CommandText = "Select SimName from SIM where SimId =" & _SimId & " "
-                Dim x As String = CStr(OleCmd.ExecuteScalar)
+                Dim CurrentName As String = CStr(OleCmd.ExecuteScalar)
                 OleCmd.CommandText = "Select count(*) from SIM where  SimName='" & SqlText(_SimName) & "' and  RefId=" & SIMHash(_RefName.ToUpper()).RefId & ""
                 ' Saving a name that already belongs to this same row is allowed. Only a clash
                 ' with a different current name is rejected.
-                If CInt(OleCmd.ExecuteScalar()) > 0 And Not (x = _SimName) Then
+                If CInt(OleCmd.ExecuteScalar()) > 0 And Not (CurrentName = _SimName) Then
                     MsgBox("Already Exists..", MsgBoxStyle.Information, _RefName)
                 Else
                     OleCmd.CommandText = "Update SIM Set SimName = '" & SqlText(_SimName) & "' Where SIMId = " & _SimId
