@@ -32,6 +32,8 @@ Public Class GridTests
         App.Run(Sub()
                     Host.Controls.Add(Grid)
                     Host.Show()
+                    ' Closed with the program, so that no window is left on screen for the next test.
+                    AddHandler App.Form.Disposed, Sub() Host.Dispose()
                     Grid.DataSource = Entries
                     Grid.TableDisplayStyle = Style
                 End Sub)
