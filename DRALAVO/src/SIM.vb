@@ -23,11 +23,7 @@ Public Class SIMAccess
             ' List keys are upper-cased, so list names match regardless of case. The table is
             ' loaded only the first time a list is bound.
             If SIMHash(RefName.ToUpper()).tbl Is Nothing Then
-                SIMHash(RefName.ToUpper()).tbl = RetTable("simName,simId", "SIM,SIMREF", "sim", "SIM.REFID=SIMREF.REFID and RefName='" & SqlText(RefName) & "'")
-                ' Column 0 is simName. Marking it non-null and unique makes the cached table
-                ' reject blank or duplicate names.
-                SIMHash(RefName.ToUpper()).tbl.Columns(0).AllowDBNull = False
-                SIMHash(RefName.ToUpper()).tbl.Columns(0).Unique = True
+                ReBind(RefName)
             End If
         Catch ex As Exception
             MsgBox("Invalid Reference Name", MsgBoxStyle.Information, "TCTSIM")
@@ -40,7 +36,8 @@ Public Class SIMAccess
     ''' </summary>
     Public Shared Sub ReBind(ByVal RefName As String)
         SIMHash(RefName.ToUpper()).tbl = RetTable("simName,simId", "SIM,SIMREF", "sim", "SIM.REFID=SIMREF.REFID and RefName='" & SqlText(RefName) & "'")
-        ' The reloaded table rejects blank or duplicate names, as the one that Bind loads.
+        ' Column 0 is simName. Marking it non-null and unique makes the cached table
+        ' reject blank or duplicate names.
         SIMHash(RefName.ToUpper()).tbl.Columns(0).AllowDBNull = False
         SIMHash(RefName.ToUpper()).tbl.Columns(0).Unique = True
     End Sub
